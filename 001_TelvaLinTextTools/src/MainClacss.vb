@@ -1,0 +1,10 @@
+Public Class MainClacss
+
+    ''' <summary>
+    ''' MainSub has an empty body, so calling it does nothing.
+    ''' </summary>
+    Sub MainSub()
+
+    End Sub
+
+End Class
