@@ -246,9 +246,10 @@ Public Class DocumentTextExtractor : Implements IDisposable
     ''' Get all text from document
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub GetText(Optional _Type As FileTypes = FileTypes.None)
-        ' Called directly, this runs synchronously on the caller's thread. If the extension
-        ' matches no branch, or any step throws, the method ends with no event raised.
+    Public Function GetText(Optional _Type As FileTypes = FileTypes.None) As String
+        ' Called directly, this runs synchronously on the caller's thread and returns the text that
+        ' TextExtracted carries. If the extension matches no branch, or any step throws, the method
+        ' ends with no event raised and returns an empty string.
         Dim rst As String = ""
 
         Try
@@ -374,7 +375,8 @@ Public Class DocumentTextExtractor : Implements IDisposable
                     Next
                     tmpDoc.Dispose()
 
-                    RaiseEvent TextExtracted(_FilePath, results.ToString, Me)
+                    rst = results.ToString
+                    RaiseEvent TextExtracted(_FilePath, rst, Me)
 
                 ElseIf _FilePath.EndsWith(".htm") Or
                    _FilePath.EndsWith(".html") Or
@@ -400,7 +402,8 @@ Public Class DocumentTextExtractor : Implements IDisposable
                         res.AppendLine(GetSlideTextByID(i))
                     Next
 
-                    RaiseEvent TextExtracted(_FilePath, res.ToString, Me)
+                    rst = res.ToString
+                    RaiseEvent TextExtracted(_FilePath, rst, Me)
 
                 ElseIf _FilePath.EndsWith(".htaccess") Or
                        _FilePath.EndsWith(".bat") Or
@@ -461,9 +464,10 @@ Public Class DocumentTextExtractor : Implements IDisposable
             End If
 
         Catch ex As Exception
-
+            rst = ""
         End Try
-    End Sub
+        Return rst
+    End Function
 #End Region
 
 #Region "CONTAINS TEXT"
