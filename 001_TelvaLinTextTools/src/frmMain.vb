@@ -17,7 +17,7 @@ Public Class frmMain
             ' Rejoining with spaces restores paths that were split apart at their spaces.
             strCommandLineArgs = Join(str, " ")
             ' Dropping this executable's own path leaves just "source|output".
-            strCommandLineArgs = strCommandLineArgs.Replace(My.Application.Info.DirectoryPath & "\TextTools.exe", "").Trim
+            strCommandLineArgs = strCommandLineArgs.Replace(IO.Path.Combine(My.Application.Info.DirectoryPath, "TextTools.exe"), "").Trim
 
             strFilePathAndType = strCommandLineArgs.Split("|"c).First.Trim
 
