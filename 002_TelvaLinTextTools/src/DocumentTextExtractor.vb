@@ -276,9 +276,9 @@ Public Class DocumentTextExtractor : Implements IDisposable
                             ' adjacent paragraphs run together.
                             rst = StripTags(reader.ReadToEnd)
                         End Using
-
-                        RaiseEvent TextExtracted(_FilePath, rst, Me)
                     End Using
+                    ' Raised once the file is closed, so handlers are free to open it again.
+                    RaiseEvent TextExtracted(_FilePath, rst, Me)
                 ElseIf _FilePath.EndsWith(".pdf") Then
                     Dim document As PDDocument = Nothing
                     Dim stripper As PDFTextStripper
@@ -501,9 +501,9 @@ Public Class DocumentTextExtractor : Implements IDisposable
                         Using reader As New IO.StreamReader(word.MainDocumentPart.GetStream)
                             rst = StripTags(reader.ReadToEnd)
                         End Using
-
-                        RaiseEvent FindResults(_FilePath, rst.ToLower.Contains(_SearchPhrase.ToLower), Me)
                     End Using
+                    ' Raised once the file is closed, so handlers are free to open it again.
+                    RaiseEvent FindResults(_FilePath, rst.ToLower.Contains(_SearchPhrase.ToLower), Me)
                 ElseIf _FilePath.EndsWith(".pdf") Then
                     ' This path reads text through the DevExpress PDF viewer by selecting all of
                     ' it, while GetText and GetPDFText use PDFBox, so the two paths may not see
