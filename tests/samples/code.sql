@@ -1,0 +1,2 @@
+-- Alpha code
+SELECT 'Bravo';
