@@ -6,6 +6,7 @@ Imports Xunit
 Public Class ExtractorTests
 
     Private Const Paragraphs = "Alpha paragraph one" & vbLf & "Bravo paragraph two"
+    Private Const Sheets = "=======> Fruit" & vbLf & "Name      Count" & vbLf & "Apple      3" & vbLf & "Pear      6" & vbLf & "=======> Notes" & vbLf & "Bravo note"
 
     ' Line breaks differ by reader, so texts are compared with carriage returns dropped.
     Private Shared Function Lines(text As String) As String
@@ -20,8 +21,8 @@ Public Class ExtractorTests
     <InlineData("sample.pdf", Paragraphs)>
     <InlineData("sample.rtf", "Alpha rich text" & vbLf & "Bravo line")>
     <InlineData("sample.txt", Paragraphs)>
-    <InlineData("sheets.xlsx", "=======> Fruit" & vbLf & "Name      Count" & vbLf & "Apple      3" & vbLf & "Pear      6" & vbLf & "=======> Notes" & vbLf & "Bravo note")>
-    <InlineData("sheets.xls", "=======> Fruit" & vbLf & "Name      Count" & vbLf & "Apple      3" & vbLf & "Pear      6" & vbLf & "=======> Notes" & vbLf & "Bravo note")>
+    <InlineData("sheets.xlsx", Sheets)>
+    <InlineData("sheets.xls", Sheets)>
     <InlineData("page.html", "Alpha web page" & vbLf & "Bravo")>
     <InlineData("deck.pptx", "Alpha slide" & vbLf & vbLf & "Bravo slide")>
     <InlineData("code.sql", "-- Alpha code" & vbLf & "SELECT 'Bravo';")>
