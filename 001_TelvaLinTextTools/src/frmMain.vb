@@ -17,11 +17,11 @@ Public Class frmMain
             ' Rejoining with spaces restores paths that were split apart at their spaces.
             strCommandLineArgs = Join(str, " ")
             ' Dropping this executable's own path leaves just "source|output".
-            strCommandLineArgs = strCommandLineArgs.Replace(IO.Path.Combine(My.Application.Info.DirectoryPath, "TextTools.exe"), "").Trim
+            strCommandLineArgs = strCommandLineArgs.Substring(str(0).Length).Trim
 
             strFilePathAndType = strCommandLineArgs.Split("|"c).First.Trim
 
-            strFileName = strCommandLineArgs.Split("|"c).Last.Trim
+            strFileName = strCommandLineArgs.Split("|"c)(1).Trim
 
             Dim DocumentTextExtractor As New TelvaLin.TextTools.DocumentTextExtractor(strFilePathAndType)
 
