@@ -96,11 +96,11 @@ Namespace DevExpress.Spreadsheet
         End Sub
 
         ''' <summary>
-        ''' Takes the sheet's own zero-based row and column indexes.
+        ''' Takes zero-based row and column offsets from the range's top-left cell.
         ''' </summary>
         Default Public ReadOnly Property Item(row As Integer, column As Integer) As Cell
             Get
-                Return _Sheet.CellAt(row, column)
+                Return _Sheet.CellAt(TopRowIndex + row, LeftColumnIndex + column)
             End Get
         End Property
     End Class

@@ -23,6 +23,7 @@ Public Class ExtractorTests
     <InlineData("sample.txt", Paragraphs)>
     <InlineData("sheets.xlsx", Sheets)>
     <InlineData("sheets.xls", Sheets)>
+    <InlineData("offset.xlsx", "=======> Offset" & vbLf & "Alpha      Bravo" & vbLf & "Charlie")>
     <InlineData("page.html", "Alpha web page" & vbLf & "Bravo")>
     <InlineData("deck.pptx", "Alpha slide" & vbLf & vbLf & "Bravo slide")>
     <InlineData("code.sql", "-- Alpha code" & vbLf & "SELECT 'Bravo';")>
@@ -40,6 +41,29 @@ Public Class ExtractorTests
         extractor.ExtractText()
         Assert.True(done.Wait(60000))
         Assert.Equal(direct, raised)
+    End Sub
+
+    <Fact>
+    Public Sub ExtractionOfAMissingFileRaisesInvalidFileType()
+        Dim extractor As New DocumentTextExtractor(Sample("missing.txt"))
+        Dim message As String = Nothing
+        AddHandler extractor.InvalidFileType, Sub(path, text) message = text
+        Assert.Equal("", extractor.GetText())
+        Assert.Contains("missing.txt", message)
+    End Sub
+
+    <Fact>
+    Public Sub PathIsReadWhateverTheCaseOfItsExtension()
+        Dim extractor As New DocumentTextExtractor With {.Path = Sample("sample.TXT")}
+        Assert.Contains(Paragraphs, Lines(extractor.GetText()))
+    End Sub
+
+    <Fact>
+    Public Sub ReadsADocxThatAnotherProgramHolds()
+        Using held = IO.File.Open(Sample("sample.docx"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            Assert.Contains("Bravo", New DocumentTextExtractor(Sample("sample.docx")).GetText())
+            Assert.Equal("True", Search(Sample("sample.docx"), "Bravo"))
+        End Using
     End Sub
 
     ''' <summary>

@@ -43,9 +43,8 @@ Public Class DocumentTextExtractor : Implements IDisposable
     ''' <remarks></remarks>
     Public Property Path As String
         Set(value As String)
-            ' Stored as given, without lowercasing, so a value like "REPORT.PDF" matches none of
-            ' the lowercase extension tests.
-            Me._FilePath = value
+            ' Lowercased, as in the constructor, so the lowercase extension tests match.
+            Me._FilePath = value.ToLower
         End Set
         Get
             Return Me._FilePath
@@ -248,8 +247,9 @@ Public Class DocumentTextExtractor : Implements IDisposable
     ''' <remarks></remarks>
     Public Function GetText(Optional _Type As FileTypes = FileTypes.None) As String
         ' Called directly, this runs synchronously on the caller's thread and returns the text that
-        ' TextExtracted carries. If the extension matches no branch, or any step throws, the method
-        ' ends with no event raised and returns an empty string.
+        ' TextExtracted carries. If the extension matches no branch, the method ends with no event
+        ' raised and returns an empty string; if any step throws, it raises InvalidFileType with the
+        ' message and returns an empty string.
         Dim rst As String = ""
 
         Try
@@ -257,16 +257,16 @@ Public Class DocumentTextExtractor : Implements IDisposable
                 If _FilePath.EndsWith(".doc") Or _FilePath.EndsWith(".odt") Or _FilePath.EndsWith(".epub") Then
                     ' The control is disposed after its text is copied and before the event is
                     ' raised.
-                    Dim tmpDoc As New ucViewerDoc
-                    tmpDoc.RichEditControl1.LoadDocument(_FilePath)
-                    rst = tmpDoc.RichEditControl1.Text
-                    tmpDoc.Dispose()
+                    Using tmpDoc As New ucViewerDoc
+                        tmpDoc.RichEditControl1.LoadDocument(_FilePath)
+                        rst = tmpDoc.RichEditControl1.Text
+                    End Using
 
                     RaiseEvent TextExtracted(_FilePath, rst, Me)
                 ElseIf _FilePath.EndsWith(".docx") Then
-                    ' Opened as editable, so the file needs write access and must not be locked by
-                    ' another process.
-                    Using word As WordprocessingDocument = WordprocessingDocument.Open(_FilePath, True)
+                    ' Opened read-only, so a read-only file, or one that another program holds open
+                    ' for reading, is read too.
+                    Using word As WordprocessingDocument = WordprocessingDocument.Open(_FilePath, False)
                         rst = ""
 
                         Using reader As New IO.StreamReader(word.MainDocumentPart.GetStream)
@@ -339,10 +339,10 @@ Public Class DocumentTextExtractor : Implements IDisposable
                         ws = tmpDoc.SpreadsheetControl1.Document.Worksheets(i)
                         Dim usedRange As Range = ws.GetUsedRange()
 
-                        For row As Integer = usedRange.TopRowIndex To usedRange.BottomRowIndex
+                        For row As Integer = 0 To usedRange.BottomRowIndex - usedRange.TopRowIndex
 
 
-                            For col As Integer = usedRange.LeftColumnIndex To usedRange.RightColumnIndex
+                            For col As Integer = 0 To usedRange.RightColumnIndex - usedRange.LeftColumnIndex
                                 ' A cell whose display text throws is skipped instead of ending
                                 ' extraction for the whole workbook.
                                 Try
@@ -465,6 +465,7 @@ Public Class DocumentTextExtractor : Implements IDisposable
 
         Catch ex As Exception
             rst = ""
+            RaiseEvent InvalidFileType(_FilePath, ex.Message)
         End Try
         Return rst
     End Function
@@ -488,14 +489,14 @@ Public Class DocumentTextExtractor : Implements IDisposable
             If _Type = FileTypes.None Then
 
                 If _FilePath.EndsWith(".doc") Or _FilePath.EndsWith(".odt") Or _FilePath.EndsWith(".epub") Then
-                    Dim tmpDoc As New ucViewerDoc
-                    tmpDoc.RichEditControl1.LoadDocument(_FilePath)
-                    rst = tmpDoc.RichEditControl1.Text
-                    tmpDoc.Dispose()
+                    Using tmpDoc As New ucViewerDoc
+                        tmpDoc.RichEditControl1.LoadDocument(_FilePath)
+                        rst = tmpDoc.RichEditControl1.Text
+                    End Using
 
                     RaiseEvent FindResults(_FilePath, rst.ToLower.Contains(_SearchPhrase.ToLower), Me)
                 ElseIf _FilePath.EndsWith(".docx") Then
-                    Using word As WordprocessingDocument = WordprocessingDocument.Open(_FilePath, True)
+                    Using word As WordprocessingDocument = WordprocessingDocument.Open(_FilePath, False)
                         rst = ""
 
                         Using reader As New IO.StreamReader(word.MainDocumentPart.GetStream)
