@@ -1,4 +1,4 @@
-Public Class MainClacss
+Public Class MainClass
 
     ''' <summary>
     ''' MainSub has an empty body, so calling it does nothing.
