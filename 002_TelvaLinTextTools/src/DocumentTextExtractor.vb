@@ -86,7 +86,7 @@ Public Class DocumentTextExtractor : Implements IDisposable
     Private _FilePath As String
 
     ''' <summary>
-    ''' Event to get the results after TexExttracted
+    ''' Event to get the results after TextExtracted
     ''' </summary>
     ''' <param name="_path"></param>
     ''' <param name="_Text"></param>
@@ -290,7 +290,7 @@ Public Class DocumentTextExtractor : Implements IDisposable
                     Finally
                         ' The document is closed before the event is raised, so handlers are free
                         ' to open or move the file.
-                        If document Is Nothing = False Then
+                        If document IsNot Nothing Then
                             document.close()
                         End If
 
@@ -331,8 +331,8 @@ Public Class DocumentTextExtractor : Implements IDisposable
                     tmpDoc.SpreadsheetControl1.LoadDocument(_FilePath)
 
 
-                    Dim cumulative As New List(Of String) With {.Capacity = 0}
-                    Dim RowArr As New List(Of String) With {.Capacity = 0}
+                    Dim cumulative As New List(Of String)
+                    Dim RowArr As New List(Of String)
                     Dim ws As Worksheet
 
                     For i As Integer = 0 To tmpDoc.SpreadsheetControl1.Document.Worksheets.Count - 1
@@ -482,7 +482,6 @@ Public Class DocumentTextExtractor : Implements IDisposable
         ' True. An unmatched extension raises no event, and any exception raises InvalidFileType
         ' with its message.
         Dim rst As String = ""
-        Dim rtn As Boolean = False
 
         Try
 
@@ -744,8 +743,7 @@ Public Class DocumentTextExtractor : Implements IDisposable
 
 
         Catch ex As Exception
-            Dim Err = ex.Message
-            RaiseEvent InvalidFileType(_FilePath, Err)
+            RaiseEvent InvalidFileType(_FilePath, ex.Message)
         End Try
 
     End Sub
@@ -763,7 +761,7 @@ Public Class DocumentTextExtractor : Implements IDisposable
             Dim stripper As New PDFTextStripper()
             rst = stripper.getText(document)
         Finally
-            If document Is Nothing = False Then
+            If document IsNot Nothing Then
                 document.close()
             End If
         End Try
