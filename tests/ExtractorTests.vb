@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' DocumentTextExtractor's jobs, through the calls that the program and its callers make.
+''' DocumentTextExtractor's extraction and search, through the calls that the program and its callers make.
 ''' </summary>
 Public Class ExtractorTests
 
